@@ -180,6 +180,8 @@ Public Class frmStoredProc
 
             ' Define the default page settings.
             pdoc.DefaultPageSettings = PrintPageSettings
+            ' Mono's preview leaves its own controller on pdoc, so each run starts from a plain one.
+            pdoc.PrintController = New System.Drawing.Printing.StandardPrintController
             StringToPrint = txtStoredProc.Text
 
             ' Assign it to the PrintDialog control.
@@ -205,6 +207,8 @@ Public Class frmStoredProc
 
             ' Define the default page settings.
             pdoc.DefaultPageSettings = PrintPageSettings
+            ' Mono's preview leaves its own controller on pdoc, so each run starts from a plain one.
+            pdoc.PrintController = New System.Drawing.Printing.StandardPrintController
             StringToPrint = txtStoredProc.Text
 
             ' Assign pdoc as the Document to be previewed.

@@ -37,7 +37,7 @@ Public Class DatabaseTests
         Using main = Connected("Right1")
             main.lbDataBases.SelectedItem = "Shop"
             Dim rows = CType(main.dgTables.DataSource, DataTable).Rows.Cast(Of DataRow)()
-            Assert.Equal({"dbo.Customers", "dbo.OrderLines", "dbo.Tags"}, rows.Select(Function(r) r(0) & "." & r(1)))
+            Assert.Equal({"dbo.Customers", "dbo.OrderLines", "dbo.Tags", "dbo.Wide"}, rows.Select(Function(r) r(0) & "." & r(1)))
             Assert.True(main.dgTables.Visible)
         End Using
     End Sub
@@ -200,8 +200,4 @@ Public Class DatabaseTests
             Assert.Equal(script, Clipboard.GetText())
         End Using
     End Sub
-
-    Private Shared Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
-    End Function
 End Class

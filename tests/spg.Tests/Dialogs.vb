@@ -15,11 +15,15 @@ Module Dialogs
                 Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(isDialog)
                 If dialog Is Nothing AndAlso Date.Now - started < TimeSpan.FromSeconds(20) Then Return
                 timer.Dispose()
-                If dialog Is Nothing Then Throw New TimeoutException("no dialog opened")
-                reply(dialog)
+                ' Past the time the newest window is closed, so that the test fails instead of hanging.
+                If dialog Is Nothing Then Application.OpenForms(Application.OpenForms.Count - 1).Close() Else reply(dialog)
             End Sub
         timer.Start()
     End Sub
+
+    Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
 
     Function Shown(Of T As Form)(ByVal form As T) As T
         form.Show()
