@@ -413,7 +413,7 @@ Public Class frmStoredProc
         strOutput = ""
         rowCount = 1
         For Each DrRowData In dtRows
-            If DrRowData.PKFflag = False Then
+            If DrRowData.PKFflag = False And DrRowData.Identity = False Then
                 If rowCount = 1 Then
                     strOutput = Space(5) & "DECLARE "
                 Else

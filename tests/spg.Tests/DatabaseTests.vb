@@ -37,7 +37,7 @@ Public Class DatabaseTests
         Using main = Connected("Right1")
             main.lbDataBases.SelectedItem = "Shop"
             Dim rows = CType(main.dgTables.DataSource, DataTable).Rows.Cast(Of DataRow)()
-            Assert.Equal({"dbo.Customers", "dbo.OrderLines", "dbo.Tags", "dbo.Wide"}, rows.Select(Function(r) r(0) & "." & r(1)))
+            Assert.Equal({"dbo.Customers", "dbo.OrderLines", "dbo.Tags", "dbo.Tickets", "dbo.Wide"}, rows.Select(Function(r) r(0) & "." & r(1)))
             Assert.True(main.dgTables.Visible)
         End Using
     End Sub
@@ -128,6 +128,17 @@ Public Class DatabaseTests
                                   "               [Country Code] = @Country_Code,",
                                   "               [Credit] = @Credit",
                                   "     WHERE CustomerId = @CustomerId"), script)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub UpdateDeclaresNoLocalForAnIdentityOutsideTheKey()
+        Using sp = StoredProc("Tickets")
+            Assert.Contains(Lines("                    @Code          char (4),",
+                                  "                    @Title          nvarchar (50) = NULL",
+                                  "AS",
+                                  "     DECLARE @p_Title          nvarchar (50)",
+                                  ""), Generated(sp, sp.rbUpdate))
         End Using
     End Sub
 

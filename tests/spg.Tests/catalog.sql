@@ -19,6 +19,7 @@ CREATE TABLE [dbo].[OrderLines] (
     CONSTRAINT PK_OrderLines PRIMARY KEY (OrderId, Line)
 )
 CREATE TABLE Tags (TagId int NOT NULL, Label nvarchar(20) NOT NULL, PRIMARY KEY (TagId, Label))
+CREATE TABLE Tickets (TicketId int IDENTITY(1, 1) NOT NULL, Code char(4) NOT NULL PRIMARY KEY, Title nvarchar(50) NULL)
 CREATE TABLE Scratch (Note nvarchar(100) NULL)
 -- Long enough that its update script takes more than one printed page.
 CREATE TABLE Wide (Id int PRIMARY KEY, Column1 int, Column2 int, Column3 int, Column4 int, Column5 int, Column6 int, Column7 int, Column8 int, Column9 int, Column10 int, Column11 int, Column12 int, Column13 int, Column14 int, Column15 int, Column16 int, Column17 int, Column18 int, Column19 int, Column20 int, Column21 int, Column22 int, Column23 int, Column24 int, Column25 int, Column26 int, Column27 int, Column28 int, Column29 int, Column30 int)
