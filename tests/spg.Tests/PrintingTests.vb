@@ -35,7 +35,7 @@ Public Class PrintingTests
     <Fact>
     Sub PrintWritesTheScriptAsAPdfOfMoreThanOnePage()
         Using sp = StoredProc("Wide")
-            Dim script = Generated(sp, sp.rbUpdate)
+            Generated(sp, sp.rbUpdate)
             Dim made = PrintedPdf(sp)
             Assert.True(CInt(Text.RegularExpressions.Regex.Match(Pdf(made, "pdfinfo"), "Pages:\s+(\d+)").Groups(1).Value) > 1)
             Dim printed = Pdf(made, "pdftotext")
