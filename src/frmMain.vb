@@ -109,7 +109,13 @@ Public Class frmMain
     End Sub
     Private Sub lbDataBases_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbDataBases.SelectedIndexChanged
         ' The grid is reset and rebound before the style is rebuilt, so each selection starts from
-        ' the same state.
+        ' the same state. The rows of the list bound before are unselected first: Mono keeps their
+        ' selection across a new DataSource, and the next click would reset rows the new list lacks.
+        If dgTables.DataSource IsNot Nothing Then
+            For row As Integer = 0 To dgTables.BindingContext(dgTables.DataSource).Count - 1
+                dgTables.UnSelect(row)
+            Next
+        End If
         dgTablesReset()
         BindData()
         FormatGridColumnStyles()
@@ -204,6 +210,8 @@ Public Class frmMain
             da = New SqlDataAdapter(sql, cn)
             cb = New SqlCommandBuilder(da)
             da.Fill(ds, USER_TABLES_LIST)
+            ' The grid is read-only, so its list offers no new row either.
+            ds.Tables(USER_TABLES_LIST).DefaultView.AllowNew = False
             dgTables.DataSource = ds.Tables(USER_TABLES_LIST)
         Catch oException As SqlException
             MessageBox.Show(oException.Number & " " & oException.Message)

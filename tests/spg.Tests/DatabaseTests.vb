@@ -14,7 +14,7 @@ Public Class DatabaseTests
     <Fact>
     Sub ConnectListsUserDatabasesSortedWithoutSystemOnes()
         Using main = Connected("Right1")
-            Assert.Equal({"Archive", "Shop"}, main.lbDataBases.Items.Cast(Of String)())
+            Assert.Equal({"Archive", "Depot", "Shop"}, main.lbDataBases.Items.Cast(Of String)())
         End Using
     End Sub
 
@@ -40,6 +40,29 @@ Public Class DatabaseTests
             Assert.Equal({"dbo.Customers", "dbo.OrderLines", "dbo.Tags", "dbo.Tickets", "dbo.Wide"}, rows.Select(Function(r) r(0) & "." & r(1)))
             Assert.True(main.dgTables.Visible)
         End Using
+    End Sub
+
+    <Fact>
+    Sub AnotherDatabaseCanBeBrowsedAfterTheGridWasUsed()
+        Using main = Connected("Right1")
+            main.lbDataBases.SelectedItem = "Archive"
+            main.dgTables.Focus()
+            main.lbDataBases.SelectedItem = "Shop"
+            ClickRowHeader(main.dgTables, 2)
+            Assert.Equal(2, main.dgTables.CurrentRowIndex)
+            main.lbDataBases.SelectedItem = "Depot"
+            ClickRowHeader(main.dgTables, 0)
+            Assert.Equal("Bins", main.dgTables(main.dgTables.CurrentRowIndex, 1))
+        End Using
+    End Sub
+
+    ''' <summary>No public member clicks a row header: the grid's own mouse handlers take the click.</summary>
+    Private Shared Sub ClickRowHeader(ByVal grid As DataGrid, ByVal row As Integer)
+        Dim cell = grid.GetCellBounds(row, 0)
+        Dim click As New MouseEventArgs(MouseButtons.Left, 1, cell.Left - 5, cell.Top + cell.Height \ 2, 0)
+        For Each handler In {"OnMouseDown", "OnMouseUp"}
+            GetType(DataGrid).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(grid, {click})
+        Next
     End Sub
 
     <Fact>

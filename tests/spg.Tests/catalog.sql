@@ -3,6 +3,7 @@ CREATE LOGIN tester WITH PASSWORD = 'Right1'
 GO
 CREATE DATABASE Shop
 CREATE DATABASE Archive
+CREATE DATABASE Depot
 GO
 USE Shop
 GO
@@ -25,4 +26,8 @@ CREATE TABLE Scratch (Note nvarchar(100) NULL)
 CREATE TABLE Wide (Id int PRIMARY KEY, Column1 int, Column2 int, Column3 int, Column4 int, Column5 int, Column6 int, Column7 int, Column8 int, Column9 int, Column10 int, Column11 int, Column12 int, Column13 int, Column14 int, Column15 int, Column16 int, Column17 int, Column18 int, Column19 int, Column20 int, Column21 int, Column22 int, Column23 int, Column24 int, Column25 int, Column26 int, Column27 int, Column28 int, Column29 int, Column30 int)
 GO
 CREATE VIEW CustomerNames AS SELECT Name FROM Customers
+GO
+USE Depot
+GO
+CREATE TABLE Bins (BinId int PRIMARY KEY)
 GO
