@@ -12,7 +12,7 @@ Public Class frmAbout
     End Sub
 
     Private Sub frmAbout_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        lblVersion.Text = "Version " & Application.ProductVersion
+        lblVersion.Text = "Version " & My.Application.Info.Version.ToString()
     End Sub
 
     Private Sub pbOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbOK.Click

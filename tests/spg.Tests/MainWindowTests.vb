@@ -49,14 +49,17 @@ Public Class MainWindowTests
         Using main = Shown(New frmMain())
             Dim mainVisibleMeanwhile As Boolean = True
             Dim aboutTitle As String = Nothing
+            Dim aboutVersion As String = Nothing
             Answer(Function(f) TypeOf f Is frmAbout,
                    Sub(about)
                        mainVisibleMeanwhile = main.Visible
                        aboutTitle = about.Controls("lblTitle").Text
+                       aboutVersion = about.Controls("lblVersion").Text
                        CType(about, frmAbout).pbOK.PerformClick()
                    End Sub)
             main.MenuItemAbout.PerformClick()
             Assert.Equal(main.Text, aboutTitle)
+            Assert.Equal("Version " & GetType(frmAbout).Assembly.GetName().Version.ToString(), aboutVersion)
             Assert.False(mainVisibleMeanwhile)
             Assert.True(main.Visible)
         End Using
