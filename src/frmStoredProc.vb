@@ -482,7 +482,7 @@ Public Class frmStoredProc
                     'Else rowCount>=2
                     strOutput = Space(11)
                 End If
-                strOutput += DrRowData.ColumnName & " = " & fnFormatVariableName(DrRowData.ColumnName)
+                strOutput += "[" & DrRowData.ColumnName & "] = " & fnFormatVariableName(DrRowData.ColumnName)
                 ' All but the last key line end in AND, so a two-column key gives two conditions
                 ' joined once.
                 If rowCount < Me.PKColCount Then
@@ -551,7 +551,7 @@ Public Class frmStoredProc
                     'rowCount >= 2
                     strOutput = Space(11)
                 End If
-                strOutput += DrRowData.ColumnName & " = " & fnFormatVariableName(DrRowData.ColumnName)
+                strOutput += "[" & DrRowData.ColumnName & "] = " & fnFormatVariableName(DrRowData.ColumnName)
                 If rowCount < Me.PKColCount Then
                     strOutput += " AND "
                 End If
@@ -643,7 +643,7 @@ Public Class frmStoredProc
                     'rowCount >= 2
                     strOutput = Space(11)
                 End If
-                strOutput += drRowData.ColumnName & " = " & fnFormatVariableName(drRowData.ColumnName)
+                strOutput += "[" & drRowData.ColumnName & "] = " & fnFormatVariableName(drRowData.ColumnName)
                 If rowCount < Me.PKColCount Then
                     strOutput += " AND "
                 End If

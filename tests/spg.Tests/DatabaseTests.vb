@@ -119,7 +119,7 @@ Public Class DatabaseTests
     Sub InsertRequiresKeyColumns()
         Using sp = StoredProc("OrderLines")
             Assert.Contains(Lines("                    @OrderId          int,",
-                                  "                    @Line          smallint,",
+                                  "                    @Line_No          smallint,",
                                   "                    @Product          varchar (30) = NULL",
                                   "AS"), Generated(sp, sp.rbInsert))
         End Using
@@ -142,7 +142,7 @@ Public Class DatabaseTests
                                   "                  @p_Country_Code = [Country Code],",
                                   "                  @p_Credit = [Credit]",
                                   "     FROM [dbo].[Customers]",
-                                  "     WHERE CustomerId = @CustomerId"), script)
+                                  "     WHERE [CustomerId] = @CustomerId"), script)
             Assert.Contains(Lines("     IF @Name IS NULL SET @Name = @p_Name",
                                   "     IF @Country_Code IS NULL SET @Country_Code = @p_Country_Code",
                                   "     IF @Credit IS NULL SET @Credit = @p_Credit",
@@ -150,7 +150,7 @@ Public Class DatabaseTests
                                   "           SET [Name] = @Name,",
                                   "               [Country Code] = @Country_Code,",
                                   "               [Credit] = @Credit",
-                                  "     WHERE CustomerId = @CustomerId"), script)
+                                  "     WHERE [CustomerId] = @CustomerId"), script)
         End Using
     End Sub
 
@@ -184,11 +184,11 @@ Public Class DatabaseTests
         Using sp = StoredProc("OrderLines")
             Assert.Contains(Lines("CREATE PROCEDURE [dbo].[p_DeleteOrderLines]",
                                   "                    @OrderId          int,",
-                                  "                    @Line          smallint",
+                                  "                    @Line_No          smallint",
                                   "AS"), Generated(sp, sp.rbDelete))
             Assert.Contains(Lines("     DELETE FROM [dbo].[OrderLines]",
-                                  "     WHERE OrderId = @OrderId AND ",
-                                  "           Line = @Line",
+                                  "     WHERE [OrderId] = @OrderId AND ",
+                                  "           [Line No] = @Line_No",
                                   "     SET @ERRORCODE = @@ERROR"), sp.txtStoredProc.Text)
         End Using
     End Sub

@@ -15,9 +15,9 @@ CREATE TABLE Customers (
 )
 CREATE TABLE [dbo].[OrderLines] (
     OrderId int NOT NULL,
-    Line smallint NOT NULL,
+    [Line No] smallint NOT NULL,
     Product varchar(30) NULL,
-    CONSTRAINT PK_OrderLines PRIMARY KEY (OrderId, Line)
+    CONSTRAINT PK_OrderLines PRIMARY KEY (OrderId, [Line No])
 )
 CREATE TABLE Tags (TagId int NOT NULL, Label nvarchar(20) NOT NULL, PRIMARY KEY (TagId, Label))
 CREATE TABLE Tickets (TicketId int IDENTITY(1, 1) NOT NULL, Code char(4) NOT NULL PRIMARY KEY, Title nvarchar(50) NULL)
