@@ -108,6 +108,8 @@ Public Class frmMain
 
     End Sub
     Private Sub lbDataBases_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lbDataBases.SelectedIndexChanged
+        ' With no database selected, as when the list is cleared, there is nothing to bind.
+        If lbDataBases.SelectedItem Is Nothing Then Exit Sub
         ' The grid is reset and rebound before the style is rebuilt, so each selection starts from
         ' the same state. The rows of the list bound before are unselected first: Mono keeps their
         ' selection across a new DataSource, and the next click would reset rows the new list lacks.
@@ -225,6 +227,8 @@ Public Class frmMain
 
     Private Sub dgTables_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgTables.DoubleClick
         Dim origInstance As frmStoredProc
+        ' An empty list has no row to open.
+        If dgTables.DataSource Is Nothing OrElse dgTables.BindingContext(dgTables.DataSource).Count = 0 Then Exit Sub
         origInstance = New frmStoredProc()
         origInstance.SQLConnectionString = fnConnectionString(txtServer.Text.ToString(), lbDataBases.SelectedItem.ToString(), rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
         origInstance.txtServer.Text = txtServer.Text
@@ -236,6 +240,7 @@ Public Class frmMain
         ' The main form is hidden while the modal dialog is open and shown again once it closes.
         Me.Visible = False
         origInstance.ShowDialog(Me)
+        origInstance.Dispose()
         Me.Visible = True
 
     End Sub
@@ -271,6 +276,7 @@ Public Class frmMain
             fnConnect = True
         Catch oException As SqlException
             MessageBox.Show(oException.Number & " " & oException.Message)
+            cn.Close()
             fnConnect = False
         End Try
         System.Windows.Forms.Cursor.Current = Cursors.Default

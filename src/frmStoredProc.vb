@@ -66,8 +66,8 @@ Public Class frmStoredProc
         ' SQLConnectionString before the form is shown.
         Dim sqlQuery As String = fnBuildColumnListQuery(Me.txtTableOwner.Text, Me.txtTableName.Text)
 
+        Dim sqlConnection As New SqlClient.SqlConnection(Me.SQLConnectionString)
         Try
-            Dim sqlConnection As New SqlClient.SqlConnection(Me.SQLConnectionString)
             Dim sqlCommand As New SqlClient.SqlCommand(sqlQuery, sqlConnection)
             Dim dtReader As SqlClient.SqlDataReader
             Dim drRowData As ColumnsRow
@@ -129,6 +129,9 @@ Public Class frmStoredProc
             Dim nullEx As NullReferenceException = CType(ex2, NullReferenceException)
             ' The stack trace is the text and the exception message is the caption.
             MessageBox.Show(nullEx.StackTrace, nullEx.Message)
+        Finally
+            ' Closing the connection also closes its reader.
+            sqlConnection.Close()
         End Try
         ' Runs even after a failed load. With no script yet, only Generate and Close stay enabled.
         ControlButtons()
@@ -688,7 +691,7 @@ Public Class frmStoredProc
         ' is no ORDER BY, so column order in every script follows the order the server returns.
         ' text, ntext and image columns are left out, and ISNULL turns missing sizes into 0 so
         ' they fit the Integer fields.
-        strQuery = strQuery & " TABLE_NAME, COLUMN_NAME,  COLUMNPROPERTY(OBJECT_ID(TABLE_NAME), COLUMN_NAME, 'IsIdentity' ) AS IsIdentity,  CASE " &
+        strQuery = strQuery & " TABLE_NAME, COLUMN_NAME,  COLUMNPROPERTY(OBJECT_ID(QUOTENAME(TABLE_SCHEMA) + '.' + QUOTENAME(TABLE_NAME)), COLUMN_NAME, 'IsIdentity' ) AS IsIdentity,  CASE " &
                     "WHEN EXISTS (SELECT *  FROM INFORMATION_SCHEMA.CONSTRAINT_COLUMN_USAGE cu  JOIN " &
                     "INFORMATION_SCHEMA.TABLE_CONSTRAINTS tc ON cu.TABLE_CATALOG = tc.TABLE_CATALOG AND  cu.TABLE_SCHEMA = tc.TABLE_SCHEMA  AND " &
                     "cu.TABLE_NAME = tc.TABLE_NAME  AND cu.CONSTRAINT_NAME = tc.CONSTRAINT_NAME  WHERE(cu.TABLE_NAME = INFORMATION_SCHEMA.COLUMNS.TABLE_NAME)  AND " &
@@ -768,6 +771,8 @@ Public Class frmStoredProc
             e.HasMorePages = False
             p = 0
         End If
+        font.Dispose()
+        StrFormat.Dispose()
 
 
     End Sub

@@ -53,8 +53,8 @@ Partial Public Class Catalog
     End Function
 
     ''' <summary>
-    ''' Reads one script: CREATE LOGIN, CREATE DATABASE, USE, CREATE TABLE and CREATE VIEW, in
-    ''' batches separated by GO.
+    ''' Reads one script: CREATE LOGIN, CREATE DATABASE, USE, CREATE SCHEMA, CREATE TABLE and CREATE
+    ''' VIEW, in batches separated by GO.
     ''' </summary>
     Sub Load(ByVal path As String)
         Dim current = FindDatabase("master")
@@ -78,6 +78,9 @@ Partial Public Class Catalog
                     i += 7
                 ElseIf word = "CREATE" AndAlso what = "DATABASE" Then
                     Databases.Add(New Database With {.Name = Unquote(tokens(i + 2))})
+                    i += 3
+                ElseIf word = "CREATE" AndAlso what = "SCHEMA" Then
+                    ' Schemas are not kept: each table names its own.
                     i += 3
                 ElseIf word = "CREATE" AndAlso what = "TABLE" Then
                     Dim table = NewTable(tokens, i + 2)

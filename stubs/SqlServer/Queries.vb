@@ -100,9 +100,14 @@ Partial Public Class Catalog
         If Regex.IsMatch(expression, "^\[?\w+\]?$") Then Return Field(expression, database, table, column)
         Dim m = Regex.Match(expression, "^ISNULL\s*\(\s*(\[?\w+\]?)\s*,\s*(-?\d+)\s*\)$", Options)
         If m.Success Then Return If(Field(m.Groups(1).Value, database, table, column), CInt(m.Groups(2).Value))
-        If Regex.IsMatch(expression, "^COLUMNPROPERTY\s*\(\s*OBJECT_ID\s*\(\s*TABLE_NAME\s*\)\s*,\s*COLUMN_NAME\s*,\s*'IsIdentity'\s*\)$", Options) Then
-            ' OBJECT_ID of a one-part name looks in the default schema, dbo: elsewhere it is NULL.
-            Dim owner = database.Tables.FirstOrDefault(Function(t) Same(t.Schema, "dbo") AndAlso Same(t.Name, table.Name))
+        m = Regex.Match(expression, "^COLUMNPROPERTY\s*\(\s*OBJECT_ID\s*\((.*)\)\s*,\s*COLUMN_NAME\s*,\s*'IsIdentity'\s*\)$", Options)
+        If m.Success Then
+            ' OBJECT_ID takes schema.name, each part plain or in brackets. A one-part name is looked
+            ' for in the default schema, dbo: elsewhere it is NULL.
+            Dim parts = Regex.Matches(StringValue(m.Groups(1).Value, database, table, column), "\[(?:[^\]]|\]\])*\]|[^.\[\]]+").
+                Cast(Of Match)().Select(Function(p) Unquote(p.Value)).ToList()
+            If parts.Count = 1 Then parts.Insert(0, "dbo")
+            Dim owner = database.Tables.FirstOrDefault(Function(t) Same(t.Schema, parts(0)) AndAlso Same(t.Name, parts(1)))
             Dim found = owner?.Columns.FirstOrDefault(Function(c) Same(c.Name, column.Name))
             If found Is Nothing Then Return Nothing
             Return If(found.IsIdentity, 1, 0)
@@ -114,6 +119,23 @@ Partial Public Class Catalog
             Return CInt(m.Groups(If(used, 2, 3)).Value)
         End If
         Throw New QueryException(102, "The SQL Server stand-in does not answer the expression " & expression)
+    End Function
+
+    ''' <summary>A string expression: literals, fields and QUOTENAME of them, joined by +.</summary>
+    Private Shared Function StringValue(ByVal expression As String, ByVal database As Database, ByVal table As Table, ByVal column As Column) As String
+        Dim value = ""
+        For Each part In SplitTop(expression, "\+")
+            Dim literalPart = Regex.Match(part, "^" & Literal & "$", Options)
+            Dim quotedPart = Regex.Match(part, "^QUOTENAME\s*\((.*)\)$", Options)
+            If literalPart.Success Then
+                value &= Unescape(literalPart.Groups(1).Value)
+            ElseIf quotedPart.Success Then
+                value &= "[" & StringValue(quotedPart.Groups(1).Value, database, table, column).Replace("]", "]]") & "]"
+            Else
+                value &= CStr(Field(part, database, table, column))
+            End If
+        Next
+        Return value
     End Function
 
     Private Shared Function Field(ByVal name As String, ByVal database As Database, ByVal table As Table, ByVal column As Column) As Object

@@ -37,7 +37,7 @@ Public Class DatabaseTests
         Using main = Connected("Right1")
             main.lbDataBases.SelectedItem = "Shop"
             Dim rows = CType(main.dgTables.DataSource, DataTable).Rows.Cast(Of DataRow)()
-            Assert.Equal({"dbo.Customers", "dbo.OrderLines", "dbo.Tags", "dbo.Tickets", "dbo.Wide"}, rows.Select(Function(r) r(0) & "." & r(1)))
+            Assert.Equal({"dbo.Customers", "dbo.OrderLines", "dbo.Tags", "dbo.Tickets", "dbo.Wide", "Sales.Orders"}, rows.Select(Function(r) r(0) & "." & r(1)))
             Assert.True(main.dgTables.Visible)
         End Using
     End Sub
@@ -68,6 +68,11 @@ Public Class DatabaseTests
     <Fact>
     Sub DoubleClickOpensTheTableInTheStoredProcWindowUntilItCloses()
         Using main = Connected("Right1")
+            Dim doubleClick = Sub() GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main.dgTables, {EventArgs.Empty})
+            ' An empty list opens nothing.
+            main.lbDataBases.SelectedItem = "Archive"
+            doubleClick()
+            Assert.True(main.Visible)
             main.lbDataBases.SelectedItem = "Shop"
             main.dgTables.CurrentRowIndex = 1
             Dim fields As String() = Nothing
@@ -81,7 +86,7 @@ Public Class DatabaseTests
                        mainVisibleMeanwhile = main.Visible
                        sp.pbExit.PerformClick()
                    End Sub)
-            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main.dgTables, {EventArgs.Empty})
+            doubleClick()
             Assert.Equal({ServerName, "Shop", "dbo", "OrderLines"}, fields)
             Assert.Contains("@OrderId          int,", script)
             Assert.False(mainVisibleMeanwhile)
@@ -112,6 +117,12 @@ Public Class DatabaseTests
                                   "          )",
                                   "     SET @ERRORCODE = @@ERROR"), script)
             Assert.Equal("p_InsertCustomers", sp.ProcName)
+        End Using
+        ' Outside dbo the identity column is looked up in the table's own schema.
+        Using sp = StoredProc("Orders", "Sales")
+            Assert.Contains(Lines("CREATE PROCEDURE [Sales].[p_InsertOrders]",
+                                  "                    @Note          nvarchar (20) = NULL",
+                                  "AS"), Generated(sp, sp.rbInsert))
         End Using
     End Sub
 

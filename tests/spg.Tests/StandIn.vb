@@ -32,12 +32,12 @@ Module StandIn
     End Function
 
     ''' <summary>The Stored Procedure window as the main window fills it, for a table of Shop.</summary>
-    Function StoredProc(ByVal table As String) As frmStoredProc
+    Function StoredProc(ByVal table As String, Optional ByVal owner As String = "dbo") As frmStoredProc
         Dim login As New SqlConnectionStringBuilder With {.DataSource = ServerName, .InitialCatalog = "Shop", .UserID = "tester", .Password = "Right1"}
         Dim form As New frmStoredProc With {.SQLConnectionString = login.ConnectionString}
         form.txtServer.Text = ServerName
         form.txtDataBase.Text = "Shop"
-        form.txtTableOwner.Text = "dbo"
+        form.txtTableOwner.Text = owner
         form.txtTableName.Text = table
         Return Shown(form)
     End Function
