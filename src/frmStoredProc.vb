@@ -121,14 +121,12 @@ Public Class frmStoredProc
             Me.ToolTipControl.SetToolTip(Me.pbPageSetup, "Click to setup a print page")
             Me.ToolTipControl.SetToolTip(Me.pbExit, "Click to return to the main window")
         Catch ex As System.Data.SqlClient.SqlException
-            Dim sqlEx As SqlClient.SqlException = CType(ex, SqlClient.SqlException)
             ' Shows the server error number before its message.
-            MessageBox.Show(sqlEx.Number & " " & sqlEx.Message)
+            MessageBox.Show(ex.Number & " " & ex.Message)
             ' Added null reference exception 2005/06/21
         Catch ex2 As NullReferenceException
-            Dim nullEx As NullReferenceException = CType(ex2, NullReferenceException)
             ' The stack trace is the text and the exception message is the caption.
-            MessageBox.Show(nullEx.StackTrace, nullEx.Message)
+            MessageBox.Show(ex2.StackTrace, ex2.Message)
         Finally
             ' Closing the connection also closes its reader.
             sqlConnection.Close()
@@ -789,7 +787,7 @@ Public Class frmStoredProc
         strOutput = "if exists(select * from dbo.sysobjects where id = object_id(N'[" & Me.txtTableOwner.Text & "].[" & ProcName & "]') and OBJECTPROPERTY(id, N'IsProcedure') = 1)"
 
         prtLines.Add(strOutput)
-        strOutput = "" & vbTab & "drop procedure [" & Me.txtTableOwner.Text & "].[" & ProcName & "]"
+        strOutput = vbTab & "drop procedure [" & Me.txtTableOwner.Text & "].[" & ProcName & "]"
         prtLines.Add(strOutput)
 
         ' CREATE PROCEDURE must start its own batch, so a GO follows the drop.
