@@ -51,8 +51,8 @@ Public Class frmMain
         ToolTipControl.SetToolTip(txtPassword, "Enter SQL Server Password.")
         ToolTipControl.SetToolTip(lbDataBases, "Select database by single click.")
         ToolTipControl.SetToolTip(dgTables, "Double click on the row to select table.")
-        ' Chr(13) & Chr(10) breaks the tooltip onto two lines.
-        ToolTipControl.SetToolTip(grpSecurityMode, "Select security mode. User name and password " & Chr(13) & Chr(10) & "is to be entered, if SQL Server security is selected")
+        ' vbCrLf breaks the tooltip onto two lines.
+        ToolTipControl.SetToolTip(grpSecurityMode, "Select security mode. User name and password " & vbCrLf & "is to be entered, if SQL Server security is selected")
         ToolTipControl.SetToolTip(pbConnect, "Click to connect.")
         ToolTipControl.SetToolTip(pbExit, "Return to operating system.")
     End Sub
@@ -198,9 +198,7 @@ Public Class frmMain
                         "AND cs.CONSTRAINT_SCHEMA = tb.TABLE_SCHEMA " & _
                         "AND cs.TABLE_NAME = tb.TABLE_NAME)"
 
-        cnStr = lbDataBases.SelectedItem.ToString()
-
-        cnStr = fnConnectionString(txtServer.Text.ToString(), cnStr, rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
+        cnStr = fnConnectionString(txtServer.Text, lbDataBases.SelectedItem.ToString(), rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
 
         da = New SqlDataAdapter()
         ds = New DataSet()
@@ -230,7 +228,7 @@ Public Class frmMain
         ' An empty list has no row to open.
         If dgTables.DataSource Is Nothing OrElse dgTables.BindingContext(dgTables.DataSource).Count = 0 Then Exit Sub
         origInstance = New frmStoredProc()
-        origInstance.SQLConnectionString = fnConnectionString(txtServer.Text.ToString(), lbDataBases.SelectedItem.ToString(), rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
+        origInstance.SQLConnectionString = fnConnectionString(txtServer.Text, lbDataBases.SelectedItem.ToString(), rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
         origInstance.txtServer.Text = txtServer.Text
         origInstance.txtDataBase.Text = lbDataBases.SelectedItem.ToString()
         ' Cells 0 and 1 are TABLE_SCHEMA and TABLE_NAME only because of the column order in the
@@ -253,7 +251,7 @@ Public Class frmMain
 
         ' The database list comes from master, so connect there first, whatever database the user
         ' picks later.
-        cnStr = fnConnectionString(txtServer.Text.ToString(), "Master", rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
+        cnStr = fnConnectionString(txtServer.Text, "Master", rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
         lbDataBases.Items.Clear()
 
 
