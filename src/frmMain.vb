@@ -224,21 +224,21 @@ Public Class frmMain
     End Sub
 
     Private Sub dgTables_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgTables.DoubleClick
-        Dim origInstance As frmStoredProc
+        Dim StoredProcForm As frmStoredProc
         ' An empty list has no row to open.
         If dgTables.DataSource Is Nothing OrElse dgTables.BindingContext(dgTables.DataSource).Count = 0 Then Exit Sub
-        origInstance = New frmStoredProc()
-        origInstance.SQLConnectionString = fnConnectionString(txtServer.Text, lbDataBases.SelectedItem.ToString(), rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
-        origInstance.txtServer.Text = txtServer.Text
-        origInstance.txtDataBase.Text = lbDataBases.SelectedItem.ToString()
+        StoredProcForm = New frmStoredProc()
+        StoredProcForm.SQLConnectionString = fnConnectionString(txtServer.Text, lbDataBases.SelectedItem.ToString(), rbWindows.Checked, txtUserId.Text.Trim(), txtPassword.Text.Trim())
+        StoredProcForm.txtServer.Text = txtServer.Text
+        StoredProcForm.txtDataBase.Text = lbDataBases.SelectedItem.ToString()
         ' Cells 0 and 1 are TABLE_SCHEMA and TABLE_NAME only because of the column order in the
         ' style and the query. Keep them in step.
-        origInstance.txtTableOwner.Text = CType(dgTables(dgTables.CurrentRowIndex, 0), String)
-        origInstance.txtTableName.Text = CType(dgTables(dgTables.CurrentRowIndex, 1), String)
+        StoredProcForm.txtTableOwner.Text = CType(dgTables(dgTables.CurrentRowIndex, 0), String)
+        StoredProcForm.txtTableName.Text = CType(dgTables(dgTables.CurrentRowIndex, 1), String)
         ' The main form is hidden while the modal dialog is open and shown again once it closes.
         Me.Visible = False
-        origInstance.ShowDialog(Me)
-        origInstance.Dispose()
+        StoredProcForm.ShowDialog(Me)
+        StoredProcForm.Dispose()
         Me.Visible = True
 
     End Sub
