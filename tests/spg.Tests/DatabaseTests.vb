@@ -229,7 +229,7 @@ Public Class DatabaseTests
                        Dim name = Descendants(dialog).OfType(Of ComboBox)().First(Function(c) c.Text = sp.ProcName)
                        offered = name.Text
                        name.Text = IO.Path.Combine(folder, name.Text)
-                       Descendants(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                       Press(dialog, "Save")
                    End Sub)
             sp.pbSave.PerformClick()
             Assert.Equal("p_DeleteCustomers", offered)

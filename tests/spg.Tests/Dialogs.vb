@@ -25,6 +25,11 @@ Module Dialogs
         Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
     End Function
 
+    ''' <summary>Clicks the dialog's button with this text, its access key aside.</summary>
+    Sub Press(ByVal dialog As Form, ByVal text As String)
+        Descendants(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = text).PerformClick()
+    End Sub
+
     Function Shown(Of T As Form)(ByVal form As T) As T
         form.Show()
         Application.DoEvents()

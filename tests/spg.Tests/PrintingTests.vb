@@ -6,10 +6,6 @@ Imports spg
 Public Class PrintingTests
     Private Shared ReadOnly PdfFolder As String = IO.Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
 
-    Private Shared Sub Press(ByVal dialog As Form, ByVal text As String)
-        Descendants(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = text).PerformClick()
-    End Sub
-
     ''' <summary>Prints with the Print dialog answered OK, and waits for the PDF that cups-pdf writes.</summary>
     Private Shared Function PrintedPdf(ByVal sp As frmStoredProc) As String
         Dim before = If(IO.Directory.Exists(PdfFolder), IO.Directory.GetFiles(PdfFolder), {})
